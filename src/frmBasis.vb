@@ -22,8 +22,6 @@ Public Class frmBasis
         'Datenübertragung und Prüfung der vier Eingabefelder auf Zahl und Leere
         Dim LocalMaxStore As Integer
 
-        ' A failed TryParse leaves the value at 0, and the calculation below still runs with it.
-        ' The field is only refilled with its default.
         If Integer.TryParse(txtMaxLager.Text, LocalMaxStore) Then
             LocalMaxStore = ToInt32(txtMaxLager.Text)
         Else
@@ -33,6 +31,7 @@ Public Class frmBasis
             txtMaxLager.Focus()
             ResetVar()
             txtMaxLager.SelectAll()
+            Exit Sub
         End If
 
         Dim LocalMomentStore As Integer
@@ -45,6 +44,7 @@ Public Class frmBasis
             txtMomentLager.Focus()
             ResetVar()
             txtMomentLager.SelectAll()
+            Exit Sub
         End If
 
         Dim LocalTwFiProd As Integer
@@ -57,6 +57,7 @@ Public Class frmBasis
             txtTwelfHours.Focus()
             ResetVar()
             txtTwelfHours.SelectAll()
+            Exit Sub
         End If
 
         Dim LocalMissingRS As Integer
@@ -71,6 +72,7 @@ Public Class frmBasis
                 txtVerbrauch.Focus()
                 ResetVar()
                 txtVerbrauch.SelectAll()
+                Exit Sub
             End If
             ' Half the daily consumption is added, so the missing amount covers one 12-hour cycle
             ' of use. For example, 1000 - 100 + 100 / 24 * 12 = 950. The Single result is rounded
