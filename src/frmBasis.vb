@@ -48,12 +48,12 @@ Public Class frmBasis
         End If
 
         Dim LocalTwFiProd As Integer
-        If Integer.TryParse(txtTwelfHours.Text, LocalTwFiProd) Then
+        If Integer.TryParse(txtTwelfHours.Text, LocalTwFiProd) AndAlso LocalTwFiProd <> 0 Then
             LocalTwFiProd = ToInt32(txtTwelfHours.Text)
         Else
             txtTwelfHours.Text = "100"
             lblWarning.Text = "Hinweis!"
-            lblWarningT.Text = "Ungültige Eingabe" + Environment.NewLine + "im Feld Produktion in 12 Std!" + Environment.NewLine + "Text oder leer."
+            lblWarningT.Text = "Ungültige Eingabe" + Environment.NewLine + "im Feld Produktion in 12 Std!" + Environment.NewLine + "Text, leer oder 0."
             txtTwelfHours.Focus()
             ResetVar()
             txtTwelfHours.SelectAll()
@@ -91,7 +91,7 @@ Public Class frmBasis
         LocalProdPerHour = Math.Round(LocalProdPerHour, 2)
         lblProdStd.Text = Convert.ToString(LocalProdPerHour)
 
-        ' The 12-hour production must be nonzero, because it is the divisor here.
+        ' The 12-hour production is nonzero (checked above), because it is the divisor here.
         Dim LocalDuration As Single = LocalMissingRS / LocalProdPerHour
         LocalDuration = Math.Round(LocalDuration, 2)
         lblDauer.Text = Convert.ToString(LocalDuration)

@@ -63,6 +63,7 @@ Public Class FrmBasisTests
             Dim Cases = {Tuple.Create(Form.txtMaxLager, "abc", "1000", "Maximaler Lagerbestand"),
                          Tuple.Create(Form.txtMomentLager, "", "100", "Momentaner Lagerbestand"),
                          Tuple.Create(Form.txtTwelfHours, "", "100", "Produktion in 12 Std"),
+                         Tuple.Create(Form.txtTwelfHours, "0", "100", "Produktion in 12 Std"),
                          Tuple.Create(Form.txtVerbrauch, "abc", "100", "Tagesverbrauch")}
             For Each Check In Cases
                 If Check.Item1 Is Form.txtVerbrauch Then
