@@ -1,11 +1,11 @@
 Imports System.Convert
 
 Public Class frmBasis
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmBasis_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadDefault()
         lblWarning.Text = "Willkommen!"
         lblWarningT.Text = "Gib Deine Werte ein!"
-        lblVersion.Text = "V. " + My.Application.Info.Version.ToString() + ""
+        lblVersion.Text = "V. " + My.Application.Info.Version.ToString()
     End Sub
 
     Private Sub btnEnde_Click(sender As Object, e As EventArgs) Handles btnEnde.Click
