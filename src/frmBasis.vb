@@ -47,9 +47,9 @@ Public Class frmBasis
             Exit Sub
         End If
 
-        Dim LocalTwFiProd As Integer
-        If Integer.TryParse(txtTwelfHours.Text, LocalTwFiProd) AndAlso LocalTwFiProd <> 0 Then
-            LocalTwFiProd = ToInt32(txtTwelfHours.Text)
+        Dim LocalProdPer12Hours As Integer
+        If Integer.TryParse(txtTwelfHours.Text, LocalProdPer12Hours) AndAlso LocalProdPer12Hours <> 0 Then
+            LocalProdPer12Hours = ToInt32(txtTwelfHours.Text)
         Else
             txtTwelfHours.Text = "100"
             lblWarning.Text = "Hinweis!"
@@ -85,7 +85,7 @@ Public Class frmBasis
         End If
 
         'Berechnung der Ausgabefelder
-        Dim LocalProdPerHour As Single = LocalTwFiProd / 12
+        Dim LocalProdPerHour As Single = LocalProdPer12Hours / 12
         ' The duration below is based on this rounded rate. For example, 100 / 12 gives 8.33, and
         ' 900 / 8.33 gives 108.04 hours.
         LocalProdPerHour = Math.Round(LocalProdPerHour, 2)
@@ -114,7 +114,7 @@ Public Class frmBasis
 
         ' Both sides are amounts per 12 hours. Without the checkbox, consumption stays 0, so this
         ' warning never shows.
-        If LocalDayConsumption / 24 * 12 > LocalTwFiProd Then
+        If LocalDayConsumption / 24 * 12 > LocalProdPer12Hours Then
             lblWarning.Text = "Warnung!"
             lblWarningT.Text = "Dein Verbrauch liegt höher" + Environment.NewLine + "als die mögliche Produktion!"
         End If
@@ -156,7 +156,7 @@ Public Class frmBasis
     Public Sub ResetVar()
         Dim LocalMaxStore As Integer = 1000
         Dim LocalMomentStore As Integer = 100
-        Dim LocalTwFiProd As Integer = 100
+        Dim LocalProdPer12Hours As Integer = 100
         Dim LocalMissingRS As Integer = 900
         Dim LocalDayConsumption As Integer = 100
         Dim LocalProdPerHour As Single = 1.0
