@@ -1,5 +1,3 @@
-Imports System.Convert
-
 Public Class frmBasis
     Private Sub frmBasis_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadDefault()
@@ -22,9 +20,7 @@ Public Class frmBasis
         'Datenübertragung und Prüfung der vier Eingabefelder auf Zahl und Leere
         Dim LocalMaxStore As Integer
 
-        If Integer.TryParse(txtMaxLager.Text, LocalMaxStore) Then
-            LocalMaxStore = ToInt32(txtMaxLager.Text)
-        Else
+        If Not Integer.TryParse(txtMaxLager.Text, LocalMaxStore) Then
             txtMaxLager.Text = "1000"
             lblWarning.Text = "Hinweis!"
             lblWarningT.Text = "Ungültige Eingabe" + Environment.NewLine + "im Feld Maximaler Lagerbestand!" + Environment.NewLine + "Text oder leer."
@@ -35,9 +31,7 @@ Public Class frmBasis
         End If
 
         Dim LocalMomentStore As Integer
-        If Integer.TryParse(txtMomentLager.Text, LocalMomentStore) Then
-            LocalMomentStore = ToInt32(txtMomentLager.Text)
-        Else
+        If Not Integer.TryParse(txtMomentLager.Text, LocalMomentStore) Then
             txtMomentLager.Text = "100"
             lblWarning.Text = "Hinweis!"
             lblWarningT.Text = "Ungültige Eingabe" + Environment.NewLine + "im Feld Momentaner Lagerbestand!" + Environment.NewLine + "Text oder leer."
@@ -48,9 +42,7 @@ Public Class frmBasis
         End If
 
         Dim LocalProdPer12Hours As Integer
-        If Integer.TryParse(txtTwelfHours.Text, LocalProdPer12Hours) AndAlso LocalProdPer12Hours <> 0 Then
-            LocalProdPer12Hours = ToInt32(txtTwelfHours.Text)
-        Else
+        If Not Integer.TryParse(txtTwelfHours.Text, LocalProdPer12Hours) OrElse LocalProdPer12Hours = 0 Then
             txtTwelfHours.Text = "100"
             lblWarning.Text = "Hinweis!"
             lblWarningT.Text = "Ungültige Eingabe" + Environment.NewLine + "im Feld Produktion in 12 Std!" + Environment.NewLine + "Text, leer oder 0."
@@ -63,9 +55,7 @@ Public Class frmBasis
         Dim LocalMissingRS As Integer
         Dim LocalDayConsumption As Integer
         If chkVerbrauch.Checked = True Then
-            If Integer.TryParse(txtVerbrauch.Text, LocalDayConsumption) Then
-                LocalDayConsumption = ToInt32(txtVerbrauch.Text)
-            Else
+            If Not Integer.TryParse(txtVerbrauch.Text, LocalDayConsumption) Then
                 txtVerbrauch.Text = "100"
                 lblWarning.Text = "Hinweis!"
                 lblWarningT.Text = "Ungültige Eingabe" + Environment.NewLine + "im Feld Tagesverbrauch!" + Environment.NewLine + "Text oder leer."
